@@ -358,7 +358,7 @@ Public Class forms_control_search
         Szukaj()
     End Sub
 
-    Private Sub gridKST_ItemDataBound(ByVal sender As System.Object, ByVal e As System.Web.UI.WebControls.DataGridItemEventArgs)
+    Private Sub gridKST_ItemDataBound(ByVal sender As System.Object, ByVal e As System.Web.UI.WebControls.DataGridItemEventArgs) Handles gridFORMS.ItemDataBound
         ' Only data rows get the hover handlers. The header, footer and separators are left alone.
         If e.Item.ItemType = Web.UI.WebControls.ListItemType.Item Or e.Item.ItemType = Web.UI.WebControls.ListItemType.AlternatingItem Then
             e.Item.Attributes.Add("onmouseover", "trh(this,0);")

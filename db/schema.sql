@@ -1,0 +1,46 @@
+-- Forms, their fields and the fields' option values, with the stored procedures that the pages
+-- call (MariaDB). Each procedure takes exactly the parameters that its caller sends. Loaded at
+-- every start: tables are kept, procedures are made anew.
+CREATE TABLE IF NOT EXISTS forms (
+  ID_form INT AUTO_INCREMENT PRIMARY KEY,
+  nazwa VARCHAR(300) NOT NULL,
+  date_start DATE NULL,
+  date_stop DATE NULL
+);
+
+CREATE TABLE IF NOT EXISTS form_fields (
+  ID_field INT AUTO_INCREMENT PRIMARY KEY,
+  ID_form INT NOT NULL REFERENCES forms (ID_form),
+  f_type VARCHAR(50) NOT NULL,
+  f_name VARCHAR(50) NOT NULL,
+  f_label VARCHAR(4000) NOT NULL,
+  value_type VARCHAR(50) NOT NULL,
+  c_width INT NOT NULL,
+  c_height INT NOT NULL,
+  c_minwidth INT NOT NULL,
+  c_maxwidth INT NOT NULL,
+  c_regexp VARCHAR(50) NOT NULL,
+  validate BOOLEAN NOT NULL,
+  required BOOLEAN NOT NULL,
+  pos INT NOT NULL
+);
+
+CREATE TABLE IF NOT EXISTS form_values (
+  ID_value INT AUTO_INCREMENT PRIMARY KEY,
+  ID_field INT NOT NULL REFERENCES form_fields (ID_field),
+  f_label VARCHAR(1000) NOT NULL,
+  f_sel BOOLEAN NOT NULL,
+  pos INT NOT NULL
+);
+
+DELIMITER //
+
+-- nazwa is a LIKE pattern; NULL lists every form.
+DROP PROCEDURE IF EXISTS ws_form_search //
+CREATE PROCEDURE ws_form_search (IN nazwa VARCHAR(300))
+BEGIN
+  SELECT f.ID_form, f.nazwa, f.date_start, f.date_stop FROM forms f
+  WHERE nazwa IS NULL OR f.nazwa LIKE nazwa ORDER BY f.nazwa, f.ID_form;
+END //
+
+DELIMITER ;
