@@ -43,4 +43,35 @@ BEGIN
   WHERE nazwa IS NULL OR f.nazwa LIKE nazwa ORDER BY f.nazwa, f.ID_form;
 END //
 
+DROP PROCEDURE IF EXISTS ws_form_quick //
+CREATE PROCEDURE ws_form_quick (IN ID_form INT)
+BEGIN
+  SELECT f.nazwa, f.date_start, f.date_stop FROM forms f WHERE f.ID_form = ID_form;
+END //
+
+-- RETURN_VALUE: the new form's id.
+DROP PROCEDURE IF EXISTS ws_form_add //
+CREATE PROCEDURE ws_form_add (IN nazwa VARCHAR(300), IN date_start DATE, IN date_stop DATE, OUT RETURN_VALUE INT)
+BEGIN
+  INSERT INTO forms (nazwa, date_start, date_stop) VALUES (nazwa, date_start, date_stop);
+  SET RETURN_VALUE = LAST_INSERT_ID();
+END //
+
+-- RETURN_VALUE: the form's id, 0 where there is no such form.
+DROP PROCEDURE IF EXISTS ws_form_mod //
+CREATE PROCEDURE ws_form_mod (IN ID_form INT, IN nazwa VARCHAR(300), IN date_start DATE, IN date_stop DATE, OUT RETURN_VALUE INT)
+BEGIN
+  UPDATE forms f SET f.nazwa = nazwa, f.date_start = date_start, f.date_stop = date_stop WHERE f.ID_form = ID_form;
+  SET RETURN_VALUE = IF(EXISTS (SELECT 1 FROM forms f WHERE f.ID_form = ID_form), ID_form, 0);
+END //
+
+-- The form's fields in their order, then their option values in their order.
+DROP PROCEDURE IF EXISTS ws_form_field_values //
+CREATE PROCEDURE ws_form_field_values (IN ID_form INT)
+BEGIN
+  SELECT f.* FROM form_fields f WHERE f.ID_form = ID_form ORDER BY f.pos, f.ID_field;
+  SELECT v.ID_value, v.ID_field, v.f_label, v.f_sel, v.pos, f.f_type FROM form_values v
+  JOIN form_fields f ON f.ID_field = v.ID_field WHERE f.ID_form = ID_form ORDER BY v.pos, v.ID_value;
+END //
+
 DELIMITER ;

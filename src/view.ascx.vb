@@ -34,10 +34,9 @@ Public Class forms_control_details_view : Inherits TELRIVEL.BaseControl
   End Sub
 
   Private Sub Page_Load(ByVal sender As System.Object, ByVal e As System.EventArgs) Handles MyBase.Load
-    If Not Page.IsPostBack Then
-      ' Inputs are built and bound only on the first request.
-      WezDane()
-    End If
+    ' Inputs are built and bound on every request: the ones made in code are not kept in view
+    ' state, and a postback of the page would show the preview without them.
+    WezDane()
   End Sub
 
 #End Region
