@@ -74,4 +74,46 @@ BEGIN
   JOIN form_fields f ON f.ID_field = v.ID_field WHERE f.ID_form = ID_form ORDER BY v.pos, v.ID_value;
 END //
 
+DROP PROCEDURE IF EXISTS ws_form_field_details //
+CREATE PROCEDURE ws_form_field_details (IN ID_field INT)
+BEGIN
+  SELECT f.* FROM form_fields f WHERE f.ID_field = ID_field;
+END //
+
+-- A pos of -1 puts the new field last.
+DROP PROCEDURE IF EXISTS ws_form_field_add //
+CREATE PROCEDURE ws_form_field_add (IN ID_form INT, IN f_type VARCHAR(50), IN f_name VARCHAR(50),
+  IN f_label VARCHAR(4000), IN value_type VARCHAR(50), IN c_width INT, IN c_height INT, IN c_minwidth INT,
+  IN c_maxwidth INT, IN c_regexp VARCHAR(50), IN validate BOOLEAN, IN required BOOLEAN, IN pos INT)
+BEGIN
+  IF pos < 0 THEN
+    SELECT COALESCE(MAX(f.pos), 0) + 1 INTO pos FROM form_fields f WHERE f.ID_form = ID_form;
+  END IF;
+  INSERT INTO form_fields (ID_form, f_type, f_name, f_label, value_type, c_width, c_height, c_minwidth,
+    c_maxwidth, c_regexp, validate, required, pos)
+  VALUES (ID_form, f_type, f_name, f_label, value_type, c_width, c_height, c_minwidth,
+    c_maxwidth, c_regexp, validate, required, pos);
+END //
+
+-- A pos of -1 leaves the field where it stands.
+DROP PROCEDURE IF EXISTS ws_form_field_mod //
+CREATE PROCEDURE ws_form_field_mod (IN ID_field INT, IN ID_form INT, IN f_type VARCHAR(50), IN f_name VARCHAR(50),
+  IN f_label VARCHAR(4000), IN value_type VARCHAR(50), IN c_width INT, IN c_height INT, IN c_minwidth INT,
+  IN c_maxwidth INT, IN c_regexp VARCHAR(50), IN validate BOOLEAN, IN required BOOLEAN, IN pos INT)
+BEGIN
+  UPDATE form_fields f SET f.f_type = f_type, f.f_name = f_name, f.f_label = f_label, f.value_type = value_type,
+    f.c_width = c_width, f.c_height = c_height, f.c_minwidth = c_minwidth, f.c_maxwidth = c_maxwidth,
+    f.c_regexp = c_regexp, f.validate = validate, f.required = required, f.pos = IF(pos < 0, f.pos, pos)
+  WHERE f.ID_field = ID_field AND f.ID_form = ID_form;
+END //
+
+-- The field goes with its option values.
+DROP PROCEDURE IF EXISTS ws_form_field_del //
+CREATE PROCEDURE ws_form_field_del (IN ID_field INT, IN ID_form INT)
+BEGIN
+  DELETE v FROM form_values v JOIN form_fields f ON f.ID_field = v.ID_field
+  WHERE f.ID_field = ID_field AND f.ID_form = ID_form;
+  DELETE f FROM form_fields f WHERE f.ID_field = ID_field AND f.ID_form = ID_form;
+END //
+
 DELIMITER ;
