@@ -116,4 +116,74 @@ BEGIN
   DELETE f FROM form_fields f WHERE f.ID_field = ID_field AND f.ID_form = ID_form;
 END //
 
+-- The form's name, the field's type and nxt, the position after the field's last value; no row
+-- where the field is not the form's.
+DROP PROCEDURE IF EXISTS ws_form_field_quick //
+CREATE PROCEDURE ws_form_field_quick (IN ID_form INT, IN ID_field INT)
+BEGIN
+  SELECT fo.nazwa, f.f_type, (SELECT COUNT(*) + 1 FROM form_values v WHERE v.ID_field = f.ID_field) AS nxt
+  FROM forms fo JOIN form_fields f ON f.ID_form = fo.ID_form WHERE fo.ID_form = ID_form AND f.ID_field = ID_field;
+END //
+
+DROP PROCEDURE IF EXISTS ws_form_field_value_details //
+CREATE PROCEDURE ws_form_field_value_details (IN ID_value INT)
+BEGIN
+  SELECT v.* FROM form_values v WHERE v.ID_value = ID_value;
+END //
+
+-- Puts value vid at position pos of its field (the last where pos is not one of 1 to the count),
+-- moving the others so that the positions stay 1, 2, 3 …
+DROP PROCEDURE IF EXISTS form_value_move //
+CREATE PROCEDURE form_value_move (IN vid INT, IN pos INT)
+BEGIN
+  DECLARE fid, was, n INT;
+  SELECT v.ID_field, v.pos INTO fid, was FROM form_values v WHERE v.ID_value = vid;
+  SELECT COUNT(*) INTO n FROM form_values v WHERE v.ID_field = fid;
+  IF pos < 1 OR pos > n THEN
+    SET pos = n;
+  END IF;
+  UPDATE form_values v SET v.pos = v.pos - 1 WHERE v.ID_field = fid AND v.pos > was;
+  UPDATE form_values v SET v.pos = v.pos + 1 WHERE v.ID_field = fid AND v.pos >= pos;
+  UPDATE form_values v SET v.pos = pos WHERE v.ID_value = vid;
+END //
+
+-- RETURN_VALUE: the new value's id.
+DROP PROCEDURE IF EXISTS ws_form_field_value_add //
+CREATE PROCEDURE ws_form_field_value_add (IN ID_field INT, IN f_label VARCHAR(1000), IN f_sel BOOLEAN, IN pos INT,
+  INOUT errcode INT, INOUT errmsg VARCHAR(255), OUT RETURN_VALUE INT)
+BEGIN
+  DECLARE n INT;
+  SELECT COUNT(*) INTO n FROM form_values v WHERE v.ID_field = ID_field;
+  INSERT INTO form_values (ID_field, f_label, f_sel, pos) VALUES (ID_field, f_label, f_sel, n + 1);
+  SET RETURN_VALUE = LAST_INSERT_ID(), errcode = 0, errmsg = '';
+  CALL form_value_move(RETURN_VALUE, pos);
+END //
+
+-- RETURN_VALUE: the value's id, 0 where the field has no such value.
+DROP PROCEDURE IF EXISTS ws_form_field_value_mod //
+CREATE PROCEDURE ws_form_field_value_mod (IN ID_value INT, IN ID_field INT, IN f_label VARCHAR(1000), IN f_sel BOOLEAN,
+  IN pos INT, INOUT errcode INT, INOUT errmsg VARCHAR(255), OUT RETURN_VALUE INT)
+BEGIN
+  IF EXISTS (SELECT 1 FROM form_values v WHERE v.ID_value = ID_value AND v.ID_field = ID_field) THEN
+    UPDATE form_values v SET v.f_label = f_label, v.f_sel = f_sel WHERE v.ID_value = ID_value;
+    CALL form_value_move(ID_value, pos);
+    SET errcode = 0, errmsg = '', RETURN_VALUE = ID_value;
+  ELSE
+    SET errcode = 1, errmsg = 'Nie ma takiej wartości.', RETURN_VALUE = 0;
+  END IF;
+END //
+
+DROP PROCEDURE IF EXISTS ws_form_field_value_del //
+CREATE PROCEDURE ws_form_field_value_del (IN ID_value INT, IN ID_field INT, INOUT errcode INT, INOUT errmsg VARCHAR(255))
+BEGIN
+  IF EXISTS (SELECT 1 FROM form_values v WHERE v.ID_value = ID_value AND v.ID_field = ID_field) THEN
+    -- Moved last first, so that the others keep their positions 1, 2, 3 …
+    CALL form_value_move(ID_value, 0);
+    DELETE FROM form_values WHERE form_values.ID_value = ID_value;
+    SET errcode = 0, errmsg = '';
+  ELSE
+    SET errcode = 1, errmsg = 'Nie ma takiej wartości.';
+  END IF;
+END //
+
 DELIMITER ;
