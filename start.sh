@@ -57,6 +57,7 @@ events {}
 http {
   include /etc/nginx/mime.types;
   access_log off;
+  charset utf-8;
   client_body_temp_path $run/tmp; fastcgi_temp_path $run/tmp; proxy_temp_path $run/tmp;
   uwsgi_temp_path $run/tmp; scgi_temp_path $run/tmp;
   server {

@@ -51,6 +51,8 @@ Public Class Browser
         Html = response.Content.ReadAsStringAsync().Result
         Address = response.RequestMessage.RequestUri
         Assert.True(response.IsSuccessStatusCode, Address.ToString() & ": " & Html)
+        ' A browser reads the pages' Polish text right only where the charset is sent.
+        Assert.Equal("utf-8", response.Content.Headers.ContentType.CharSet)
         Return Html
     End Function
 
