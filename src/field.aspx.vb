@@ -119,8 +119,10 @@ Public Class forms_control_field
             db.Dispose()
             db = Nothing
 
-            ' Rows(0) is read without checking the row count, so the procedure must return a row
-            ' for fid.
+            ' A field deleted meanwhile (in another window) gives no row: nothing is loaded and
+            ' the delete buttons stay hidden.
+            If globDS.Tables(0).Rows.Count = 0 Then Exit Sub
+
             Select Case field
                 Case "label"
                     tbTxtFName.Text = FunkcjeWeb.WezStr(globDS.Tables(0).Rows(0)("f_name"), "", 0)
@@ -135,11 +137,15 @@ Public Class forms_control_field
                     tbTBMinWidth.Text = FunkcjeWeb.WezInt(globDS.Tables(0).Rows(0)("c_minwidth"), 0)
                     tbTBMaxWidth.Text = FunkcjeWeb.WezInt(globDS.Tables(0).Rows(0)("c_maxwidth"), 0)
                     tbTBRegexp.Text = FunkcjeWeb.WezStr(globDS.Tables(0).Rows(0)("c_regexp"), "", 0)
+                    rblTBDataTyp.SelectedValue = FunkcjeWeb.WezStr(globDS.Tables(0).Rows(0)("value_type"), "text", 0)
+                    rblTBValidate.SelectedValue = IIf(FunkcjeWeb.WezBool(globDS.Tables(0).Rows(0)("validate"), False), "1", "0")
+                    rblTBReq.SelectedValue = IIf(FunkcjeWeb.WezBool(globDS.Tables(0).Rows(0)("required"), True), "1", "0")
 
                     ibDelTextBox.Visible = True
                 Case "dropdown", "radio", "checkbox"
                     tbDropRadioChkFName.Text = FunkcjeWeb.WezStr(globDS.Tables(0).Rows(0)("f_name"), "", 0)
                     tbDropRadioChkLabel.Text = FunkcjeWeb.WezStr(globDS.Tables(0).Rows(0)("f_label"), "", 0)
+                    rblDropRadioChkReq.SelectedValue = IIf(FunkcjeWeb.WezBool(globDS.Tables(0).Rows(0)("required"), True), "1", "0")
 
                     ibDelDropRadioChk.Visible = True
             End Select
@@ -161,7 +167,7 @@ Public Class forms_control_field
 
         Dim f As New MyField
         f.name = FunkcjeWeb.WezStr(tbTBFName.Text, "", 0).ToLower
-        f.label = FunkcjeWeb.WezStr(tbTBLabel.Text, "", 0).ToLower
+        f.label = FunkcjeWeb.WezStr(tbTBLabel.Text, "", 0)
         f.value_type = FunkcjeWeb.WezStr(rblTBDataTyp.SelectedValue, "", 0).ToLower
         f.width = FunkcjeWeb.WezInt(tbTBCols.Text, 0)
         f.height = FunkcjeWeb.WezInt(tbTBRows.Text, 0)
@@ -177,7 +183,7 @@ Public Class forms_control_field
 
         Dim f As New MyField
         f.name = FunkcjeWeb.WezStr(tbDropRadioChkFName.Text, "", 0).ToLower
-        f.label = FunkcjeWeb.WezStr(tbDropRadioChkLabel.Text, "", 0).ToLower
+        f.label = FunkcjeWeb.WezStr(tbDropRadioChkLabel.Text, "", 0)
         f.required = FunkcjeWeb.WezInt(rblDropRadioChkReq.SelectedValue, 0)
         Update(f)
     End Sub

@@ -15,11 +15,11 @@ Public Class FieldEditorTests
             Assert.Contains(Reload, b.Click("ibAddDropRadioChk", "tbDropRadioChkFName", type & "1", "tbDropRadioChkLabel", "Lista " & type))
         Next
         Dim html = b.Open("details.aspx?ID=" & id)
-        Assert.Matches("<b>miasto</b>(.|\n)*<b>sekcja</b> Druga część \(label\)(.|\n)*<b>opis</b> opis sprawy \(textbox\)" &
+        Assert.Matches("<b>miasto</b>(.|\n)*<b>sekcja</b> Druga część \(label\)(.|\n)*<b>opis</b> Opis sprawy \(textbox\)" &
                        "(.|\n)*<b>dropdown1</b>(.|\n)*<b>radio1</b>(.|\n)*<b>checkbox1</b>", html)
         Dim preview = html.Substring(html.IndexOf("<h3>Podgląd"))
         Assert.Matches("<textarea [^>]*cols=""20"" rows=""4""", preview)
-        Assert.Contains("<B>lista checkbox</B>", preview)
+        Assert.Contains("<B>Lista checkbox</B>", preview)
     End Sub
 
     <Fact>
@@ -32,7 +32,7 @@ Public Class FieldEditorTests
         Assert.Matches("value=""3""[^>]*tbTBRows", html)
         Assert.Matches("value=""25""[^>]*tbTBMaxWidth", html)
         Assert.Contains(Reload, b.Click("ibAddTextBox", "tbTBLabel", "Komentarz", "tbTBRows", "5"))
-        Assert.Equal("komentarz|5|25|2", Browser.Sql("SELECT CONCAT_WS('|', f_label, c_height, c_maxwidth, pos) FROM form_fields WHERE ID_field = @p0", fid))
+        Assert.Equal("Komentarz|5|25|1|1|2", Browser.Sql("SELECT CONCAT_WS('|', f_label, c_height, c_maxwidth, validate, required, pos) FROM form_fields WHERE ID_field = @p0", fid))
     End Sub
 
     <Fact>
@@ -46,6 +46,7 @@ Public Class FieldEditorTests
         Dim html = b.Open("details.aspx?ID=" & id)
         Assert.DoesNotContain("miasto", html)
         Assert.DoesNotContain("Gdańsk", html)
+        Assert.DoesNotContain("ibDelDropRadioChk", b.Open("field.aspx?ID=" & id & "&FID=" & fid & "&field=dropdown"))
     End Sub
 
     <Fact>
