@@ -116,6 +116,7 @@ Public Class forms_control_value
     Public vid As Integer
     Public nxt As Integer
     Public ftype As String
+    Private pos As Integer
 #End Region
 
 #Region "Page Events"
@@ -151,12 +152,12 @@ Public Class forms_control_value
                 tbWartValue.Rows = 1
                 trKolDef.Visible = True
                 DlKol.Items.Clear()
-                ' Positions run from 1 to nxt, and the last one is preselected. With nxt = 4 the
-                ' list holds "1" to "4" and "4" is selected.
+                ' Positions run from 1 to nxt. An edited value's own position is preselected, else
+                ' the last one: with nxt = 4 the list holds "1" to "4" and "4" is selected.
                 For i = 1 To nxt
                     DlKol.Items.Add(CType(i, String))
                 Next
-                DlKol.SelectedIndex = nxt - 1
+                DlKol.SelectedIndex = IIf(pos > 0, pos, nxt) - 1
         End Select
 
     End Sub
@@ -166,7 +167,8 @@ Public Class forms_control_value
 
         ibDelVal.Visible = False
 
-        ' A vid above zero edits an existing value. Its label is loaded and delete is offered.
+        ' A vid above zero edits an existing value. Its label, selected flag and position are
+        ' loaded and delete is offered.
         ' Otherwise a new value is being added and delete stays hidden.
         If FunkcjeWeb.WezInt(vid, 0) > 0 Then
             mydane = New TELRIVEL.SqlData()
@@ -178,9 +180,14 @@ Public Class forms_control_value
             mydane.Dispose()
             mydane = Nothing
 
-            ' Only the first row's label is loaded. The position list is set afterwards by
-            ' Poustawiaj and always preselects the last position.
+            ' A value deleted meanwhile (in another window) gives no row: nothing is loaded and
+            ' delete stays hidden.
+            If ds.Tables(0).Rows.Count = 0 Then Exit Sub
+
+            ' The position list is set afterwards by Poustawiaj, which preselects pos.
             tbWartValue.Text = FunkcjeWeb.WezStr(ds.Tables(0).Rows(0).Item("f_label"), "", 0)
+            DlReq.SelectedValue = CType(FunkcjeWeb.WezBool(ds.Tables(0).Rows(0).Item("f_sel"), False), String)
+            pos = FunkcjeWeb.WezInt(ds.Tables(0).Rows(0).Item("pos"), 0)
 
             ibDelVal.Visible = True
         End If
@@ -220,8 +227,7 @@ Public Class forms_control_value
         mydane = Nothing
 
         ' Only a positive return value from the procedure counts as success. When it is zero or
-        ' less, the popup stays open with the posted values, and errcode and errmsg are read but
-        ' not shown.
+        ' less, the popup stays open with the posted values and shows errmsg.
         If retstr > 0 Then
             Dim sTmp As String = ""
             sTmp += "<SCRIPT>" + vbCrLf
@@ -238,6 +244,8 @@ Public Class forms_control_value
             Response.Clear()
             Response.Write(sTmp)
             Response.End()
+        Else
+            lblErr.Text = msgerr
         End If
 
     End Sub
@@ -281,6 +289,8 @@ Public Class forms_control_value
             Response.Clear()
             Response.Write(sTmp)
             Response.End()
+        Else
+            lblErr.Text = msgerr
         End If
     End Sub
 End Class

@@ -29,10 +29,16 @@ Public Class ValueEditorTests
     Public Sub ChangeAValue()
         Dim id, fid As Integer, page = SampleField(id, fid)
         Dim vid = Browser.Sql("SELECT ID_value FROM form_values WHERE ID_field = @p0 AND f_label = 'Kraków'", fid)
+        Browser.Sql("UPDATE form_values SET f_sel = 1 WHERE ID_value = @p0", vid)
         Dim b As New Browser()
-        Assert.Contains("value=""Kraków""", b.Open(page & "&VID=" & vid.ToString() & "&field=dropdown"))
+        Dim html = b.Open(page & "&VID=" & vid.ToString() & "&field=dropdown")
+        Assert.Contains("value=""Kraków""", html)
+        Assert.Matches("<option selected=""selected"" value=""2"">2</option>", html)
+        Assert.Contains(Closed, b.Click("ibSaveVal"))
+        Assert.Equal("1Gdańsk 2Kraków*", Values(fid))
+        b.Open(page & "&VID=" & vid.ToString() & "&field=dropdown")
         Assert.Contains(Closed, b.Click("ibSaveVal", "tbWartValue", "Kielce", "DlKol", "1"))
-        Assert.Equal("1Kielce 2Gdańsk", Values(fid))
+        Assert.Equal("1Kielce* 2Gdańsk", Values(fid))
     End Sub
 
     <Fact>
@@ -44,6 +50,8 @@ Public Class ValueEditorTests
         Assert.Contains(Closed, b.Click("ibDelVal"))
         Assert.Equal("1Kraków", Values(fid))
         Assert.DoesNotContain("Gdańsk", b.Open("details.aspx?ID=" & id))
+        ' The editor of the deleted value, opened again as from another window, no longer offers delete.
+        Assert.DoesNotContain("ibDelVal", b.Open(page & "&VID=" & vid.ToString() & "&field=dropdown"))
     End Sub
 
     <Fact>
