@@ -169,6 +169,7 @@ Public Class forms_control_details_view : Inherits TELRIVEL.BaseControl
   Private designerPlaceholderDeclaration As System.Object
 
    Protected Overrides Sub OnUnload(ByVal e As System.EventArgs)
+        MyBase.OnUnload(e)
         ' The DataSet lives for one request only.
         If Not globDS Is Nothing Then globDS.Dispose()
         globDS = Nothing

@@ -55,13 +55,16 @@ Public Class FormPageTests
     Public Sub PreviewShowsTheInputsAlsoAfterAPostback()
         Dim id = SampleForm("Podgląd")
         Dim b As New Browser()
+        Dim fid = Browser.Sql("SELECT ID_field FROM form_fields WHERE ID_form = @p0 AND f_type = 'textbox'", id)
         b.Open("details.aspx?ID=" & id)
-        For Each html In {b.Html, b.Click("ibGoEdit")}
+        For Each html In {b.Html, b.Click("ibGoEdit", "tb_" & fid.ToString(), "wpisane")}
             Dim preview = html.Substring(html.IndexOf("<h3>Podgląd"))
             Assert.Matches("<td [^>]*colspan=""2""><B>Dane osobowe</B>", preview)
             Assert.Matches("<textarea [^>]*cols=""30"" rows=""3""", preview)
             Assert.Matches("<select [^>]*>\s*<option (selected=""selected"" )?value=""\d+"">Gdańsk</option>\s*<option value=""\d+"">Krak&#243;w</option>", preview)
         Next
+        ' What was typed into the preview comes back with the postback.
+        Assert.Matches(">\s*wpisane</textarea>", b.Html)
     End Sub
 
     <Fact>
