@@ -1,4 +1,4 @@
-#Region ""
+#Region " Imports "
 
 Imports System.Data
 

@@ -6,7 +6,7 @@
 </tr></table>
 <p>Nazwa (* zastępuje dowolny ciąg znaków):
   <asp:TextBox id="tbSrchNaz" runat="server" Columns="40" />
-  <asp:ImageButton id="ImageButton1" runat="server" ImageUrl="img/button.png" AlternateText="Szukaj" /></p>
+  <asp:ImageButton id="ibSearch" runat="server" ImageUrl="img/button.png" AlternateText="Szukaj" /></p>
 <asp:DataGrid id="gridFORMS" runat="server" AutoGenerateColumns="False" CellPadding="4">
   <Columns>
     <asp:HyperLinkColumn HeaderText="Nazwa" DataTextField="nazwa" DataNavigateUrlField="ID_form" DataNavigateUrlFormatString="details.aspx?ID={0}" />

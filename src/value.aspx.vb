@@ -39,7 +39,7 @@ Public Class forms_form_value
         Dim mydane As New SqlData
         Dim p_label As String = Nothing
         Dim nxt As Integer
-        Dim myconrol As forms_control_value
+        Dim mycontrol As forms_control_value
 
         mydane.CreateCommand("ws_form_field_quick")
         mydane.AddParamToCommand("@ID_form", cid, SqlDbType.Int)
@@ -61,16 +61,16 @@ Public Class forms_form_value
 
         ' The properties are set before Controls.Add. Adding the control runs its Init and Load,
         ' and its Page_Load already needs ftype and nxt.
-        myconrol = CType(Page.LoadControl("value.ascx"), forms_control_value)
+        mycontrol = CType(Page.LoadControl("value.ascx"), forms_control_value)
 
-        myconrol.oid = cid
-        myconrol.fid = fid
-        myconrol.vid = vid
-        myconrol.ftype = ftype
-        myconrol.nxt = nxt
+        mycontrol.oid = cid
+        mycontrol.fid = fid
+        mycontrol.vid = vid
+        mycontrol.ftype = ftype
+        mycontrol.nxt = nxt
 
-        mainHolder.Controls.Add(myconrol)
-        myconrol = Nothing
+        mainHolder.Controls.Add(mycontrol)
+        mycontrol = Nothing
 
     End Sub
 
@@ -312,7 +312,7 @@ Public Class forms_control_search
     Protected WithEvents tdCreate As System.Web.UI.HtmlControls.HtmlTableCell
     Protected WithEvents tdAdmin As System.Web.UI.HtmlControls.HtmlTableCell
     Protected WithEvents tbSrchNaz As System.Web.UI.WebControls.TextBox
-    Protected WithEvents ImageButton1 As System.Web.UI.WebControls.ImageButton
+    Protected WithEvents ibSearch As System.Web.UI.WebControls.ImageButton
     Protected WithEvents tdReports As System.Web.UI.HtmlControls.HtmlTableCell
 
 
@@ -364,11 +364,11 @@ Public Class forms_control_search
 
 #End Region
 
-    Private Sub ImageButton1_Click(ByVal sender As System.Object, ByVal e As System.Web.UI.ImageClickEventArgs) Handles ImageButton1.Click
+    Private Sub ibSearch_Click(ByVal sender As System.Object, ByVal e As System.Web.UI.ImageClickEventArgs) Handles ibSearch.Click
         Szukaj()
     End Sub
 
-    Private Sub gridKST_ItemDataBound(ByVal sender As System.Object, ByVal e As System.Web.UI.WebControls.DataGridItemEventArgs) Handles gridFORMS.ItemDataBound
+    Private Sub gridFORMS_ItemDataBound(ByVal sender As System.Object, ByVal e As System.Web.UI.WebControls.DataGridItemEventArgs) Handles gridFORMS.ItemDataBound
         ' Only data rows get the hover handlers. The header, footer and separators are left alone.
         If e.Item.ItemType = Web.UI.WebControls.ListItemType.Item Or e.Item.ItemType = Web.UI.WebControls.ListItemType.AlternatingItem Then
             e.Item.Attributes.Add("onmouseover", "trh(this,0);")
@@ -447,7 +447,7 @@ Public Class forms_form_field
         fname = FunkcjeWeb.WezStr(FunkcjeWeb.WezParam("FIELD", False, 0), "", 0).ToLower
 
         Dim mydane As New SqlData
-        Dim myconrol As forms_control_field
+        Dim mycontrol As forms_control_field
 
         mydane.CreateCommand("ws_form_quick")
         mydane.AddParamToCommand("@ID_form", cid, SqlDbType.Int)
@@ -465,14 +465,14 @@ Public Class forms_form_field
 
         ' oid, fid and field are set before Controls.Add so they are in place when the control's
         ' own events run.
-        myconrol = CType(Page.LoadControl("field.ascx"), forms_control_field)
+        mycontrol = CType(Page.LoadControl("field.ascx"), forms_control_field)
 
-        myconrol.oid = cid
-        myconrol.fid = fid
-        myconrol.field = fname
+        mycontrol.oid = cid
+        mycontrol.fid = fid
+        mycontrol.field = fname
 
-        mainHolder.Controls.Add(myconrol)
-        myconrol = Nothing
+        mainHolder.Controls.Add(mycontrol)
+        mycontrol = Nothing
 
     End Sub
 

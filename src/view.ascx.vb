@@ -59,7 +59,7 @@ Public Class forms_control_details_view : Inherits TELRIVEL.BaseControl
 
 #Region "Funkcje z Repeaterow"
 
-  Private Sub repFields_ItemDataBound1(ByVal sender As Object, ByVal e As System.Web.UI.WebControls.RepeaterItemEventArgs) Handles repFields.ItemDataBound
+  Private Sub repFields_ItemDataBound(ByVal sender As Object, ByVal e As System.Web.UI.WebControls.RepeaterItemEventArgs) Handles repFields.ItemDataBound
     ' Header, footer and separator items carry no DataItem, so only data rows are built.
     If e.Item.ItemType = ListItemType.Item Or e.Item.ItemType = ListItemType.AlternatingItem Then
       Dim dr As DataRowView = e.Item.DataItem

@@ -23,7 +23,7 @@ Public Class FormPageTests
         Assert.Contains("<b>" & name & "</b>", html)
         Assert.Contains("2026-05-01", html)
         b.Open("search.aspx")
-        Assert.Contains(">" & name & "</a>", b.Click("ImageButton1", "tbSrchNaz", name))
+        Assert.Contains(">" & name & "</a>", b.Click("ibSearch", "tbSrchNaz", name))
     End Sub
 
     <Fact>

@@ -16,11 +16,11 @@ Public Class SearchTests
         Browser.Sql("INSERT INTO forms (nazwa) VALUES (@p0)", token & " wniosek")
         Dim b As New Browser()
         b.Open("search.aspx")
-        Dim html = b.Click("ImageButton1", "tbSrchNaz", token & "*ank*")
+        Dim html = b.Click("ibSearch", "tbSrchNaz", token & "*ank*")
         Assert.Contains("<a href=""details.aspx?ID=" & id.ToString() & """>" & token & " ankieta</a></td><td>2026-03-01</td>", html)
         Assert.DoesNotContain(token & " wniosek", html)
         Assert.Contains("onmouseover=""trh(this,0);""", html)
-        html = b.Click("ImageButton1", "tbSrchNaz", "")
+        html = b.Click("ibSearch", "tbSrchNaz", "")
         Assert.Contains(token & " ankieta", html)
         Assert.Contains(token & " wniosek", html)
     End Sub
